@@ -346,7 +346,7 @@ Public MustInherit Class PVController
 
             ' CBool accepts "True"/"False" in any case, or numeric text (0 is False). Any
             ' other value throws, and that exception is not caught here.
-            Dim enabledAttribute As XmlAttribute = configurationNode.Attributes.Item("enabled")
+            Dim enabledAttribute As XmlAttribute = configurationNode.Attributes("enabled")
 
             If enabledAttribute IsNot Nothing Then
                 enabled = CBool(enabledAttribute.Value)

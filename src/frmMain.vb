@@ -82,7 +82,7 @@ Public Class frmMain
     ''' Gain input is cached in m_GainInput and read back from there by the Gain setter. Power, Fan
     ''' and Peltier inputs are read from the controller instead.
     ''' </summary>
-    Default Private Property GainInput(pmt As Integer) As clsQuadGaAsPController.ConfigInputMethod
+    Private Property GainInput(pmt As Integer) As clsQuadGaAsPController.ConfigInputMethod
         Get
             Return Me.m_GainInput(pmt - 1)
         End Get
