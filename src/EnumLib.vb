@@ -112,7 +112,7 @@ Module EnumLib
             ' OverflowException, which is not caught here.
             Dim iEnumValue As Integer = CType(stringValue, Integer)
             If [Enum].IsDefined(enumType, iEnumValue) Then
-                enumValue = DirectCast([Enum].Parse(enumType, stringValue), T)
+                enumValue = DirectCast([Enum].ToObject(enumType, iEnumValue), T)
                 Return True
             End If
         End If
