@@ -35,6 +35,12 @@ Public MustInherit Class ControllerTest
         Return m_Form
     End Function
 
+    ''' <summary>Starts the controller as frmMain's Load does, with a window for its status lines.</summary>
+    Protected Sub StartController(Optional ByVal config As String = Configuration, Optional ByVal user As String = "<Nothing />", Optional ByVal master As String = "<Nothing />")
+        MainForm = New frmMain()
+        Controller.Startup(StartupInfo(config, user, master))
+    End Sub
+
     Protected Shared Function StartupInfo(ByVal config As String, Optional ByVal user As String = "<Nothing />", Optional ByVal master As String = "<Nothing />") As PVControllerStartupInfoStruct
         Dim documents(2) As Xml.XmlDocument
         Dim texts() As String = {config, master, user}

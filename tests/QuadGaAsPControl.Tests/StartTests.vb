@@ -18,9 +18,8 @@ Public Class StartTests
     <Fact>
     Public Sub StartupWithNoUnitAttachedLeavesTheControllerInactive()
         Attach("")
-        MainForm = New frmMain()
 
-        Controller.Startup(StartupInfo(Configuration))
+        StartController()
 
         Assert.False(Controller.IsActive)
         Assert.Contains("Connecting to Quad GaAsP Controller failed!", CStr(MainForm.lstStatus.Items(0)))
