@@ -489,6 +489,7 @@ Public MustInherit Class PVController
             End If
 
             Try
+                If Not ReadEnvironment(configurationEnvironmentNode, masterConfigurationEnvironmentNode, enabled) Then Return False
             Catch ex As Exception
                 Return False
             End Try
@@ -587,7 +588,8 @@ Public MustInherit Class PVController
 
         Dim environmentSaved As Boolean = False
 
-        ' The default result is True. Only an exception from Deactivate changes it.
+        ' The default result is True. An exception from Deactivate or a failed save of the
+        ' environment makes it False.
         Shutdown = True
 
         ' WasActive is only ever set to True here. An inactive controller keeps whatever value
@@ -609,7 +611,8 @@ Public MustInherit Class PVController
 
         If shutdownParameters.EnvironmentNodeName IsNot Nothing Then
 
-            Shutdown = Shutdown
+            environmentSaved = SaveEnvironment(pWriter, shutdownParameters)
+            Shutdown = Shutdown AndAlso environmentSaved
         End If
 
     End Function
@@ -652,6 +655,17 @@ Public MustInherit Class PVController
     End Function
 
     Private Function SaveEnvironment(ByVal pWriter As XmlWriter, ByVal shutdownParameters As PVController.ShutdownParametersStruct) As Boolean
+
+        If shutdownParameters.EnvironmentNodeName IsNot Nothing Then
+            Try
+                WriteEnvironment(pWriter)
+            Catch ex As Exception
+                Return False
+            End Try
+        End If
+
+        Return True
+
     End Function
 
     ''' <summary>
