@@ -4,8 +4,6 @@ Imports Xunit
 Public Class ControllerCallTests
     Inherits ControllerTest
 
-    Private Const TwoUnits As String = "<Config><QuadGaAsPController enabled=""True"" secondControllerPresent=""True"" secondControllerSN=""1234"" /></Config>"
-
     <Fact>
     Public Sub GroupSettersReachEveryChannelOfEveryUnitAndRaiseTheirEvents()
         Attach("00000001,00001234")

@@ -11,6 +11,7 @@ Public MustInherit Class ControllerTest
     Implements IDisposable
 
     Protected Const Configuration As String = "<Config><QuadGaAsPController enabled=""True"" secondControllerPresent=""False"" secondControllerSN="""" /></Config>"
+    Protected Const TwoUnits As String = "<Config><QuadGaAsPController enabled=""True"" secondControllerPresent=""True"" secondControllerSN=""1234"" /></Config>"
     Protected ReadOnly Controller As clsQuadGaAsPController = PVController(Of clsQuadGaAsPController).Current
     Private m_Form As frmMain
 

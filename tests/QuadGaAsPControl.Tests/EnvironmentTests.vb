@@ -11,7 +11,6 @@ Public Class EnvironmentTests
     ''' sets a delay of 1750 ms, so only a loaded environment puts it on the unit.
     ''' </summary>
     Private Const Settings As String = "<GaAsPSettings><GainInput>Rear</GainInput><FanInput>USB</FanInput><FanState>Off</FanState><PeltierInput>Front</PeltierInput><PeltierState>On</PeltierState><PowerInput>Front</PowerInput><AutoResetDelay>1750</AutoResetDelay><MuteAlarm>True</MuteAlarm></GaAsPSettings>"
-    Private Const TwoUnits As String = "<Config><QuadGaAsPController enabled=""True"" secondControllerPresent=""True"" secondControllerSN=""1234"" /></Config>"
 
     <Theory>
     <InlineData("00000011", "<Environment>" & Settings & "</Environment>", "<Environment />")>
