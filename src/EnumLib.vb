@@ -107,9 +107,9 @@ Module EnumLib
 
         ' finally check for an integer value that can be cast directly to the enumeration without
         ' being specified as an actual value for specific enumeration values
-        If IsNumeric(stringValue) Then
-            ' Fractional text is rounded, so "2.5" becomes 2. Text too large for Integer throws
-            ' OverflowException, which is not caught here.
+        If IsNumeric(stringValue) AndAlso Math.Abs(CDbl(stringValue)) <= Integer.MaxValue Then
+            ' Fractional text is rounded, so "2.5" becomes 2. Text too large for Integer matches
+            ' no member.
             Dim iEnumValue As Integer = CType(stringValue, Integer)
             If [Enum].IsDefined(enumType, iEnumValue) Then
                 enumValue = DirectCast([Enum].ToObject(enumType, iEnumValue), T)

@@ -27,6 +27,7 @@ Public Class RuleTests
     Public Sub CEnumFailsOrGivesTheDefault()
         Assert.Equal("Dim is not a member of SwitchState.", Assert.Throws(Of Exception)(Function() CEnum(Of SwitchState)("Dim")).Message)
         Assert.Equal(SwitchState.On, CEnum(Of SwitchState)("", SwitchState.On))
+        Assert.Equal(SwitchState.On, CEnum(Of SwitchState)("99999999999", SwitchState.On))
         Dim value As SwitchState
         Assert.False(CEnum(Of SwitchState)(value, "Dim", SwitchState.On))
         Assert.Equal(SwitchState.On, value)
