@@ -11,7 +11,11 @@ Imports System.Text.RegularExpressions
 ' Description: This module contains utility functions that are missing in the
 ' upgraded VB.NET environment.
 
-Public Class PinPtr(Of SomeType)
+''' <summary>
+''' Pins an object in place, such as an array, so native code can fill it through Ptr. A
+''' structure would be boxed, and native writes would reach only that copy.
+''' </summary>
+Public Class PinPtr(Of SomeType As Class)
 Implements IDisposable
     Private disposedValue As Boolean = False
     Private m_handle As Runtime.InteropServices.GCHandle
