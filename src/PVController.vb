@@ -366,11 +366,11 @@ Public MustInherit Class PVController
                 End If
             End If
 
-            ' Only a False return aborts startup. An exception thrown by the override lets
-            ' startup continue.
+            ' A False return or an exception thrown by the override aborts startup.
             Try
                 If Not Me.ReadConfiguration(configurationNode, enabled) Then Return False
             Catch ex As Exception
+                Return False
             End Try
 
         End If
@@ -411,7 +411,7 @@ Public MustInherit Class PVController
             End If
         End If
 
-        Return True
+        Return environmentLoaded
 
     End Function
 
@@ -511,7 +511,7 @@ Public MustInherit Class PVController
 
         If commonParameters.EnvironmentNodeName IsNot Nothing Then
 
-            ' Both a missing root and a missing section fail. Unlike ReadConfiguration in
+            ' Both a missing root and a missing section fail. As with ReadConfiguration in
             ' Startup, exceptions from ReadTemplate become False.
             If environmentNode Is Nothing Then Return False
             environmentNode = environmentNode.SelectSingleNode("./" & Me.StartupParameters.EnvironmentNodeName)
@@ -809,13 +809,13 @@ Public MustInherit Class PVController(Of T As New) : Inherits PVController
 #Region " Shared Locking "
 
     ''' <summary>
-    ''' The monitor object is created on first use. Monitor.Enter is reentrant, so each Lock
+    ''' The monitor object is created once, on first use, even when threads race. Monitor.Enter is reentrant, so each Lock
     ''' needs one Unlock on the same thread.
     ''' </summary>
     Public Shared Sub Lock()
 
         If m_oMonitorObject Is Nothing Then
-            m_oMonitorObject = New Object
+            System.Threading.Interlocked.CompareExchange(m_oMonitorObject, New Object, Nothing)
         End If
 
         System.Threading.Monitor.Enter(m_oMonitorObject)
@@ -828,7 +828,7 @@ Public MustInherit Class PVController(Of T As New) : Inherits PVController
         If millisecondsTimeout = -1 Then Lock() : Return True
 
         If m_oMonitorObject Is Nothing Then
-            m_oMonitorObject = New Object
+            System.Threading.Interlocked.CompareExchange(m_oMonitorObject, New Object, Nothing)
         End If
 
         ' Call Unlock only when this returns True.

@@ -17,14 +17,24 @@ Public Class clsQuadGaAsPController
         ' This counts units whose Connect returned True. Units are connected from last to first,
         ' so the second unit is opened by its configured serial number first. The first unit,
         ' which has no serial number, then skips it as already open and takes another device.
-        For i As Integer = m_ControllerUnits.Count - 1 To 0 Step -1
-            If (m_ControllerUnits(i).Connect()) Then
-                hasErrors += 1
+        Try
+            For i As Integer = m_ControllerUnits.Count - 1 To 0 Step -1
+                If (m_ControllerUnits(i).Connect()) Then
+                    hasErrors += 1
+                End If
+            Next
+        Finally
+            ' Unless every unit connected, the units that did are closed again, because
+            ' Deactivate skips them while Active is False and they could not be opened again.
+            If (hasErrors <> m_ControllerUnits.Count()) Then
+                For Each controllerUnit As clsQuadGaAsPControllerUnit In m_ControllerUnits
+                    controllerUnit.Disconnect()
+                Next
             End If
-        Next
+        End Try
 
         ' Active is set only if every unit connected. Connect throws when no matching device is
-        ' free, and that exception is not caught here.
+        ' free, and that exception goes on to the caller once the units are closed.
         Active = (hasErrors = m_ControllerUnits.Count())
 
         ' The stored settings are pushed to the hardware only after Active is True, because every
@@ -665,14 +675,16 @@ Public Class clsQuadGaAsPController
 
             If (availableIndex >= 0) Then
                 ' Open, reset and purge must all succeed, or the result stays False with nothing
-                ' logged. The link is 115200 baud, 8 data bits, 1 stop bit, no parity. The unit
-                ' only counts as connected if a firmware version query returns something other
-                ' than NoFirmwareVersion.
+                ' logged. A step that fails closes the device again. The link is 115200 baud, 8
+                ' data bits, 1 stop bit, no parity. The unit only counts as connected if a
+                ' firmware version query returns something other than NoFirmwareVersion.
                 If (OpenByIndex(availableIndex) AndAlso ResetDevice() AndAlso Purge()) Then
                     If (Not SetBaudRate(FT_BAUD_115200)) Then
+                        Close()
                         Throw New Exception("Error while setting the baud rate for the serial connection to Quad GaAsP Controller S/N " & m_SerialNumber)
                     End If
                     If (Not SetDataCharacteristics(FT_DATA_BITS_8, FT_STOP_BITS_1, FT_PARITY_NONE)) Then
+                        Close()
                         Throw New Exception("Error while setting the data characteristics for the serial connection to Quad GaAsP Controller S/N " & m_SerialNumber)
                     End If
                     ' Everything is OK.  Establish communication with the board
@@ -694,6 +706,7 @@ Public Class clsQuadGaAsPController
                 End If
             End If
 
+            If (Not isConnected) Then Close()
             Return isConnected
         End Function
 

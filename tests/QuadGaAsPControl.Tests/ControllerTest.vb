@@ -37,10 +37,10 @@ Public MustInherit Class ControllerTest
     End Function
 
     ''' <summary>Starts the controller as frmMain's Load does, with a window for its status lines.</summary>
-    Protected Sub StartController(Optional ByVal config As String = Configuration, Optional ByVal user As String = "<Nothing />", Optional ByVal master As String = "<Nothing />")
+    Protected Function StartController(Optional ByVal config As String = Configuration, Optional ByVal user As String = "<Nothing />", Optional ByVal master As String = "<Nothing />") As Boolean
         MainForm = New frmMain()
-        Controller.Startup(StartupInfo(config, user, master))
-    End Sub
+        Return Controller.Startup(StartupInfo(config, user, master))
+    End Function
 
     Protected Shared Function StartupInfo(ByVal config As String, Optional ByVal user As String = "<Nothing />", Optional ByVal master As String = "<Nothing />") As PVControllerStartupInfoStruct
         Dim documents(2) As Xml.XmlDocument

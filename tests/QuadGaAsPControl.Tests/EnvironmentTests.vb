@@ -60,10 +60,29 @@ Public Class EnvironmentTests
 
     <Fact>
     Public Sub SecondUnitThatIsNotAttachedLeavesTheControllerInactive()
-        StartController(TwoUnits)
+        Assert.False(StartController(TwoUnits))
 
         Assert.False(Controller.IsActive)
         Assert.Contains("Unit with serial number 00001234 is not available", CStr(MainForm.lstStatus.Items(0)))
+    End Sub
+
+    <Fact>
+    Public Sub SecondUnitIsClosedAgainWhenTheFirstFindsNoUnit()
+        Attach("00001234")
+
+        Assert.False(StartController(TwoUnits))
+
+        Assert.False(Unit("00001234").IsOpen)
+    End Sub
+
+    <Fact>
+    Public Sub ConfigurationThatCannotBeReadStopsStartup()
+        StartController()
+        Controller.Deactivate()
+
+        Assert.False(StartController("<Config><QuadGaAsPController enabled=""True"" /></Config>"))
+
+        Assert.False(Controller.IsActive)
     End Sub
 
     <Fact>
@@ -72,9 +91,10 @@ Public Class EnvironmentTests
         File.Delete(logFile)
         Attach("00000099:off")
 
-        StartController()
+        Assert.False(StartController())
 
         Assert.False(Controller.IsActive)
+        Assert.False(Unit("00000099").IsOpen)
         Assert.Contains("the read operation timed out!", File.ReadAllText(logFile))
     End Sub
 End Class
