@@ -968,9 +968,10 @@ Public Class clsQuadGaAsPController
         ''' All device traffic goes through here under lockObj, so a query and its reply cannot
         ''' interleave with another thread's command. A reply is copied out only when Response is
         ''' not Nothing on entry; getters pass "" to receive it, and setters pass Nothing, which
-        ''' still waits for the terminator but discards the text. Exceptions are logged and
-        ''' swallowed rather than rethrown, so on any failure Response keeps the value the caller
-        ''' passed in and callers see "" and raise their own bad-response error.
+        ''' still waits for the terminator but discards the text. Exceptions are logged. For a
+        ''' getter they are then swallowed, so Response keeps the value the caller passed in and
+        ''' the getter sees "" and raises its own bad-response error. A setter has no reply to
+        ''' check, so the exception is thrown on to it.
         ''' </summary>
         Private Function SendCommand(ByVal Command As String, Optional ByRef Response As String = Nothing) As Integer
             SyncLock (lockObj)
@@ -1072,6 +1073,7 @@ Public Class clsQuadGaAsPController
                 Catch ex As Exception
                     ' Best effort to log something went wrong
                     PVFiles.LogExceptionError(ex, System.Environment.StackTrace)
+                    If (Response Is Nothing) Then Throw
                 End Try
             End SyncLock
             ' This returns the last FT_Status. A purge or write failure that was thrown and logged

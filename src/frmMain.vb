@@ -71,10 +71,15 @@ Public Class frmMain
         ' skips this when Load failed to connect.
         If m_QuadGaAsPController.IsActive Then
             Dim pmt As Integer
-            For pmt = 1 To 4
-                ' The Gain setter writes the controller even when gain is under panel control.
-                Me.Gain(pmt) = 0
-            Next
+            Try
+                For pmt = 1 To 4
+                    ' The Gain setter writes the controller even when gain is under panel control.
+                    Me.Gain(pmt) = 0
+                Next
+            Catch ex As Exception
+                ' A unit that no longer answers still lets the window close; the failure is in
+                ' the error log.
+            End Try
             m_QuadGaAsPController.Shutdown(Nothing)
         End If
     End Sub

@@ -100,6 +100,8 @@ Public Class ControllerCallTests
         StartController()
 
         Assert.Equal("Index is out of bounds!", Assert.Throws(Of Exception)(Function() clsQuadGaAsPController.Gain(2, 1)).Message)
+        Unit().Answering = False
+        Assert.Contains("timed out", Assert.Throws(Of Exception)(Sub() clsQuadGaAsPController.MuteAlarm = True).Message)
 
         Controller.Deactivate()
 

@@ -134,4 +134,15 @@ Public Class WindowTests
         Assert.False(Controller.IsActive)
         Assert.False(Unit().IsOpen)
     End Sub
+
+    <Fact>
+    Public Sub ClosingStillDisconnectsAUnitThatNoLongerAnswers()
+        Dim form As frmMain = StartForm()
+        Unit().Answering = False
+
+        form.Close()
+
+        Assert.True(form.IsDisposed)
+        Assert.False(Unit().IsOpen)
+    End Sub
 End Class
