@@ -809,8 +809,8 @@ Public MustInherit Class PVController(Of T As New) : Inherits PVController
 #Region " Shared Locking "
 
     ''' <summary>
-    ''' The monitor object is created once, on first use, even when threads race. Monitor.Enter is reentrant, so each Lock
-    ''' needs one Unlock on the same thread.
+    ''' The monitor object is created once, on first use, even when threads race. Monitor.Enter
+    ''' is reentrant, so each Lock needs one Unlock on the same thread.
     ''' </summary>
     Public Shared Sub Lock()
 
