@@ -13,20 +13,20 @@ Public Class clsQuadGaAsPController
         If (Active) Then
             Return
         End If
-        Dim hasErrors As Integer = 0
+        Dim connectedUnits As Integer = 0
         ' This counts units whose Connect returned True. Units are connected from last to first,
         ' so the second unit is opened by its configured serial number first. The first unit,
         ' which has no serial number, then skips it as already open and takes another device.
         Try
             For i As Integer = m_ControllerUnits.Count - 1 To 0 Step -1
                 If (m_ControllerUnits(i).Connect()) Then
-                    hasErrors += 1
+                    connectedUnits += 1
                 End If
             Next
         Finally
             ' Unless every unit connected, the units that did are closed again, because
             ' Deactivate skips them while Active is False and they could not be opened again.
-            If (hasErrors <> m_ControllerUnits.Count()) Then
+            If (connectedUnits <> m_ControllerUnits.Count()) Then
                 For Each controllerUnit As clsQuadGaAsPControllerUnit In m_ControllerUnits
                     controllerUnit.Disconnect()
                 Next
@@ -35,7 +35,7 @@ Public Class clsQuadGaAsPController
 
         ' Active is set only if every unit connected. Connect throws when no matching device is
         ' free, and that exception goes on to the caller once the units are closed.
-        Active = (hasErrors = m_ControllerUnits.Count())
+        Active = (connectedUnits = m_ControllerUnits.Count())
 
         ' The stored settings are pushed to the hardware only after Active is True, because every
         ' setter below throws while inactive. The power state is not pushed here.
