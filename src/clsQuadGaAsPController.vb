@@ -372,11 +372,11 @@ Public Class clsQuadGaAsPController
             End If
             Return m_PowerState
         End Get
-        Set(ByVal e As SwitchState)
+        Set(ByVal value As SwitchState)
             If (Not Active) Then
                 Throw New Exception(m_NotActiveExceptionMsg)
             End If
-            m_PowerState = e
+            m_PowerState = value
             For Each controllerUnit As clsQuadGaAsPControllerUnit In m_ControllerUnits
                 For PMT As Integer = 1 To 4
                     controllerUnit.Power(PMT) = m_PowerState
@@ -524,11 +524,11 @@ Public Class clsQuadGaAsPController
             End If
             Return m_PowerInput
         End Get
-        Set(ByVal e As ConfigInputMethod)
+        Set(ByVal value As ConfigInputMethod)
             If (Not Active) Then
                 Throw New Exception(m_NotActiveExceptionMsg)
             End If
-            m_PowerInput = e
+            m_PowerInput = value
             For Each controllerUnit As clsQuadGaAsPControllerUnit In m_ControllerUnits
                 For PMT As Integer = 1 To 4
                     controllerUnit.ConfigPower(PMT) = m_PowerInput
