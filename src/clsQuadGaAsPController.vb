@@ -742,7 +742,6 @@ Public Class clsQuadGaAsPController
             Get
                 Dim retVal As String = ""
                 SendCommand(Cmd.Fan & " " & pmt, retVal)
-                Dim isValid As Boolean = False
                 Try
                     Return System.Enum.Parse(GetType(SwitchState), retVal)
                 Catch ex As Exception
@@ -758,7 +757,6 @@ Public Class clsQuadGaAsPController
             Get
                 Dim retVal As String = ""
                 SendCommand(Cmd.Peltier & " " & pmt, retVal)
-                Dim isValid As Boolean = False
                 Try
                     Return System.Enum.Parse(GetType(SwitchState), retVal)
                 Catch ex As Exception
@@ -774,7 +772,6 @@ Public Class clsQuadGaAsPController
             Get
                 Dim retVal As String = ""
                 SendCommand(Cmd.Power & " " & pmt, retVal)
-                Dim isValid As Boolean = False
                 Try
                     Return System.Enum.Parse(GetType(SwitchState), retVal)
                 Catch ex As Exception
