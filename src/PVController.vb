@@ -310,9 +310,8 @@ Public MustInherit Class PVController
     Public Function Startup(ByVal startupInfo As PVControllerStartupInfoStruct) As Boolean
 
         Dim startupParameters As PVController.StartupParametersStruct = Nothing
-        Dim enabled As Boolean = Nothing
-        Dim environmentNode As XmlNode = Nothing
-        Dim environmentLoaded As Boolean = Nothing
+        Dim enabled As Boolean
+        Dim environmentLoaded As Boolean
         Dim updatedSplashScreen As Boolean = False
 
         ' *****************************************************************************************************
