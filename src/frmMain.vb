@@ -23,9 +23,9 @@ Public Class frmMain
         ' form.
         config.LoadXml("<Config><QuadGaAsPController enabled=""True"" secondControllerPresent=""False"" secondControllerSN="""" /></Config>")
 
-        Dim nothing1 As New Xml.XmlDocument
-        nothing1.LoadXml("<Nothing />")
-        Dim quadGaAsPInfo As New PVControllerStartupInfoStruct(config.DocumentElement, nothing1, nothing1)
+        Dim emptyEnvironment As New Xml.XmlDocument
+        emptyEnvironment.LoadXml("<Nothing />")
+        Dim quadGaAsPInfo As New PVControllerStartupInfoStruct(config.DocumentElement, emptyEnvironment, emptyEnvironment)
 
         m_QuadGaAsPController = PVController(Of clsQuadGaAsPController).Current
         m_QuadGaAsPController.Startup(quadGaAsPInfo)
